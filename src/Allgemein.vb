@@ -199,6 +199,7 @@ Module Allgemein
                 Dim j As String = Class_h.ini_einlesen(vini_datei, "ForceAutoLogon")
                 If j = "1" Then
                     vForceAutoLogon = True
+                    f.ForceAutoLogon.Checked = vForceAutoLogon
                 End If
             End If
         Catch ex As Exception
