@@ -9,6 +9,7 @@ Imports System.Runtime.ExceptionServices
 ''' </summary>
 Public Module TestHost
     Public Const WinlogonKey As String = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
+    Private Const WinlogonFolder As String = "LocalMachine/software/microsoft/windows nt/currentversion/winlogon"
     Public Dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "autologon-tests-" & Guid.NewGuid().ToString("N"))).FullName
     Public Shown As New List(Of String)
     Public Answer As DialogResult
@@ -20,10 +21,10 @@ Public Module TestHost
 
     Private Sub Start_ui_thread()
         ui = New Threading.Thread(Sub()
-                                           For Each a In work.GetConsumingEnumerable()
-                                               a()
-                                           Next
-                                       End Sub)
+                                      For Each a In work.GetConsumingEnumerable()
+                                          a()
+                                      Next
+                                  End Sub)
         ui.IsBackground = True
         ui.SetApartmentState(Threading.ApartmentState.STA)
         ui.Start()
@@ -78,7 +79,7 @@ Public Module TestHost
     ''' <summary>A new registry folder holding the Winlogon key, as stubs/winlogon-key.sh makes it.</summary>
     Public Function NewRegistry() As String
         Dim store = Path.Combine(Dir, "registry-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(Path.Combine(store, "LocalMachine/software/microsoft/windows nt/currentversion/winlogon"))
+        Directory.CreateDirectory(Path.Combine(store, WinlogonFolder))
         Return store
     End Function
 
@@ -103,8 +104,9 @@ Public Module TestHost
         vlog_file_name = "Autologon.log"
         File.Delete(vini_datei)
         File.Delete(vlog_file_name)
-        For Each name In Winlogon().GetValueNames()
-            Winlogon().DeleteValue(name)
+        Dim key = Winlogon()
+        For Each name In key.GetValueNames()
+            key.DeleteValue(name)
         Next
         Shown.Clear()
         Answer = DialogResult.OK
@@ -137,7 +139,7 @@ Public Module TestHost
             Assert.True(p.ExitCode = 0, p.StandardError.ReadToEnd())
         End Using
         Dim values As New Dictionary(Of String, String)
-        Dim xml = Path.Combine(registry, "LocalMachine/software/microsoft/windows nt/currentversion/winlogon/values.xml")
+        Dim xml = Path.Combine(registry, WinlogonFolder, "values.xml")
         If File.Exists(xml) Then
             For Each v In XDocument.Load(xml).Root.Elements("value")
                 values(v.Attribute("name").Value) = v.Value
