@@ -242,6 +242,7 @@ Module Allgemein
                             autalr = True
                         End If
                     End If
+                    hklm1.Close()
                 Catch ex As Exception
                 End Try
                 If autalr = False Then
@@ -303,8 +304,10 @@ Module Allgemein
         Try
             Application.Run(f)
         Catch ex As Exception
+            Class_h_log.write_log(vlog_eventlog, vlog_file, vlog_table, True, vcaption, "Application.Run", Err.Description)
             If vsilent = False Then
                 Try
+                    MsgBox(ex.Message, MsgBoxStyle.Critical, vcaption)
                 Catch ex2 As Exception
                 End Try
             End If

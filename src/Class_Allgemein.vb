@@ -25,7 +25,10 @@ Public Class Class_Allgemein
         Gview.AddArc(0, (h - D), D, D, 90, 90)
         Gview.AddLine(0, h - r, 0, r)               'Unten links nach oben links
         Gview.AddArc(0, 0, D, D, 180, 90)
+        Dim xregion_alt As Region = f.Region
         f.Region = New Region(Gview)
+        If xregion_alt IsNot Nothing Then xregion_alt.Dispose()
+        Gview.Dispose()
         f.TransparencyKey = Color.WhiteSmoke
 
         'Schatten erzeugen
@@ -35,11 +38,13 @@ Public Class Class_Allgemein
         e.Graphics.FillRectangle(Brushes.WhiteSmoke, b)
         b = New Rectangle(voffset_schatten, f.Height - voffset_schatten, f.Width, f.Height)
         lightgrayBrush = New LinearGradientBrush(b, Color.DarkGray, Color.WhiteSmoke, LinearGradientMode.Vertical)
-        e.Graphics.FillRectangle(Brushes.DarkGray, b)
+        e.Graphics.FillRectangle(lightgrayBrush, b)
+        lightgrayBrush.Dispose()
         'Rechts
         b = New Rectangle(f.Width - voffset_schatten, voffset_schatten, f.Width, f.Height)
         backgroundBrush = New LinearGradientBrush(b, Color.DarkGray, Color.WhiteSmoke, LinearGradientMode.Horizontal)
-        e.Graphics.FillRectangle(Brushes.DarkGray, b)
+        e.Graphics.FillRectangle(backgroundBrush, b)
+        backgroundBrush.Dispose()
     End Sub
     Function gridview_get_columname(ByVal xdatagridview As DataGridView, ByVal xcolumn As Integer) As String
         'Warum? Wenn Benutzer Spalten umstellt, verändern sich auch die Indexwerte der Columns. Allerdings

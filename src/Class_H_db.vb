@@ -31,8 +31,8 @@ Public Class class_h_db
                 End If
         End Select
         Try
-            v_db.ConnectionString = xsql
             If v_db.State <> ConnectionState.Open Then
+                v_db.ConnectionString = xsql
                 v_db.Open()
             End If
 
@@ -53,10 +53,9 @@ Public Class class_h_db
             If Allgemein.v_db.State <> ConnectionState.Closed Then
                 Allgemein.v_db.Close()
             End If
+            db_close = True
         Catch ex As Exception
             db_close = False
-        Finally
-            db_close = True
         End Try
     End Function
 
@@ -80,6 +79,7 @@ Public Class class_h_db
         Catch ex As Exception
             error_description = Err.Description
             class_h_log.write_log(Allgemein.vlog_eventlog, Allgemein.vlog_file, vlog_table, True, "get_double()", xsql, Err.Description)
+            db_close()
         End Try
         Return xvalue
     End Function
@@ -103,6 +103,7 @@ Public Class class_h_db
         Catch ex As Exception
             error_description = Err.Description
             class_h_log.write_log(Allgemein.vlog_eventlog, Allgemein.vlog_file, vlog_table, True, "get_boolean()", xsql, Err.Description)
+            db_close()
         End Try
         Return xvalue
     End Function
@@ -126,6 +127,7 @@ Public Class class_h_db
         Catch ex As Exception
             error_description = Err.Description
             class_h_log.write_log(Allgemein.vlog_eventlog, Allgemein.vlog_file, vlog_table, True, "get_date()", xsql, Err.Description)
+            db_close()
         End Try
         Return xdate
     End Function
@@ -149,6 +151,7 @@ Public Class class_h_db
         Catch ex As Exception
             error_description = Err.Description
             class_h_log.write_log(Allgemein.vlog_eventlog, Allgemein.vlog_file, vlog_table, True, "get_sring()", xsql, Err.Description)
+            db_close()
         End Try
         Return xvalue
     End Function
@@ -391,9 +394,8 @@ Public Class class_h_db
 
     Public Shared Function sql_datum_von_bis(ByVal xvon As Date, ByVal xbis As Date) As String
         Dim xstring As String = " BETWEEN '" & Format(xvon, "dd") & "-" & Format(xvon, "MM") & "-" & Format(xvon, "yyyy") & " 00:00:00'"
-        ' The upper bound has no time part, so the database reads it as midnight at the start of
-        ' xbis.
-        xstring = xstring & " AND '" & Format(xbis, "dd") & "-" & Format(xbis, "MM") & "-" & Format(xbis, "yyyy") & "' "
+        ' The upper bound is the end of xbis, so the whole last day is included.
+        xstring = xstring & " AND '" & Format(xbis, "dd") & "-" & Format(xbis, "MM") & "-" & Format(xbis, "yyyy") & " 23:59:59' "
         Return xstring
     End Function
 

@@ -24,8 +24,8 @@ Public Class Class_autologon
             "CurrentVersion\" & _
             "Winlogon"
         Dim xForceAutoLogon As String = ""
+        Dim hklm1 As Microsoft.Win32.RegistryKey = Nothing
         Try
-            Dim hklm1 As Microsoft.Win32.RegistryKey
             Try
                 hklm1 = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(lname, True)
             Catch ex As Exception
@@ -101,6 +101,8 @@ Public Class Class_autologon
             '
         Catch x As Exception
             status_fehler_show(Err.Description, True)
+        Finally
+            If hklm1 IsNot Nothing Then hklm1.Close()
         End Try
     End Sub
 
@@ -130,6 +132,7 @@ Public Class Class_autologon
                 Catch ex As Exception
                 End Try
             End If
+            hklm1.Close()
         Catch err As Exception
         End Try
 
@@ -145,8 +148,8 @@ Public Class Class_autologon
             "CurrentVersion\" & _
             "Winlogon"
         Dim vset As String = ""
+        Dim hklm1 As Microsoft.Win32.RegistryKey = Nothing
         Try
-            Dim hklm1 As Microsoft.Win32.RegistryKey
             Dim lname As String = vname
             Try
                 hklm1 = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(lname, True)
@@ -158,6 +161,7 @@ Public Class Class_autologon
             '
             Try
                 hklm1.SetValue("AutoAdminLogon", "0", Microsoft.Win32.RegistryValueKind.String)
+                hklm1.DeleteValue("DefaultPassword", False)
             Catch ex As Exception
                 status_fehler_show("Fehler beim Schreiben von AutoAdminLogon=0" & " in '" & lname & "' (" & Err.Description & ").", True)
                 Exit Sub
@@ -171,6 +175,8 @@ Public Class Class_autologon
 
         Catch x As Exception
             status_fehler_show(Err.Description, True)
+        Finally
+            If hklm1 IsNot Nothing Then hklm1.Close()
         End Try
     End Sub
 

@@ -70,7 +70,7 @@ Public Class Class_h
 
                 xencryptor = .CreateEncryptor()
 
-                xklartext = System.Text.Encoding.ASCII.GetBytes(xinput)
+                xklartext = System.Text.Encoding.UTF8.GetBytes(xinput)
                 xreturn = System.Convert.ToBase64String(xencryptor.TransformFinalBlock(xklartext, 0, xklartext.Length))
             End With
 
@@ -153,7 +153,7 @@ Public Class Class_h
 
                 xdecryptor = .CreateDecryptor()
                 xchiffre = Convert.FromBase64String(xinput)
-                xreturn = System.Text.Encoding.ASCII.GetString((xdecryptor.TransformFinalBlock(xchiffre, 0, xchiffre.Length)))
+                xreturn = System.Text.Encoding.UTF8.GetString((xdecryptor.TransformFinalBlock(xchiffre, 0, xchiffre.Length)))
 
             End With
 
@@ -175,8 +175,8 @@ Public Class Class_h
         shell_run_short = False
 
         Try
-            Dim xprocess As New System.Diagnostics.Process
-            System.Diagnostics.Process.Start(xprogramm)
+            Dim xprocess As System.Diagnostics.Process = System.Diagnostics.Process.Start(xprogramm)
+            If xprocess IsNot Nothing Then xprocess.Dispose()
             shell_run_short = True
         Catch ex As Exception
             error_description = Err.Description
@@ -215,6 +215,7 @@ Public Class Class_h
                 MsgBox(Err.Description, MsgBoxStyle.Critical, Allgemein.vcaption)
             End If
             error_description = Err.Description
+            shell_run = -1
         End Try
     End Function
 
@@ -228,8 +229,8 @@ Public Class Class_h
             Dim xzeile As String
             Do While xstreamreader.Peek <> -1
                 xzeile = xstreamreader.ReadLine
-                If LCase(Left(xzeile, Len(xeintrag))) = xeintrag Then
-                    ' gefunden = normaler INI-Eintrag
+                If LCase(Left(xzeile, Len(xeintrag))) = xeintrag AndAlso InStr(" =#" & vbTab, Mid$(xzeile, Len(xeintrag) + 1, 1)) > 0 Then
+                    ' gefunden = normaler INI-Eintrag (der ganze Name, nicht nur der Anfang eines längeren)
                     xzeile = Mid$(xzeile, Len(xeintrag) + 1)
                     xzeile = Trim(xzeile)
                     ' Kommentar trennen
@@ -308,20 +309,19 @@ Public Class Class_h
                 Dim xspaltentrennung As Integer
                 Do While xstreamreader.Peek <> -1
                     xzeile = xstreamreader.ReadLine
+                    ' jede Zeile bleibt erhalten (auch Abschnitte und Kommentare), unter fortlaufendem Namen
+                    xchildnode = xxmldoc.CreateNode(XmlNodeType.Attribute, "z" & xparentnode.Attributes.Count, "")
+                    xchildnode.Value = xzeile
                     xspaltentrennung = InStr(xzeile, "=")
                     If xspaltentrennung > 0 Then ' Spaltentrennungssymbol muss drin vorkommen
                         x = LCase(Trim(Left$(xzeile, xspaltentrennung - 1)))
-                        xchildnode = xxmldoc.CreateNode(XmlNodeType.Attribute, x, "")
 
                         If x = LCase(xeintrag) Then
-                            x = xwert_neu
+                            xchildnode.Value = x & "=" & xwert_neu
                             xwert_wurde_verändert = True
-                        Else
-                            x = Mid(xzeile, xspaltentrennung + 1)
                         End If
-                        xchildnode.Value = x
-                        xparentnode.Attributes.Append(xchildnode)
                     End If
+                    xparentnode.Attributes.Append(xchildnode)
                 Loop
                 xstreamreader.Close()
                 xdateistream.Close()
@@ -333,8 +333,8 @@ Public Class Class_h
 
             If xwert_wurde_verändert = False Then
                 ' '' Datei nicht gefunden ODER eintrag nicht gefunden -> neuen Eintrag anlegen
-                xchildnode = xxmldoc.CreateNode(XmlNodeType.Attribute, xeintrag, "")
-                xchildnode.Value = xwert_neu
+                xchildnode = xxmldoc.CreateNode(XmlNodeType.Attribute, "z" & xparentnode.Attributes.Count, "")
+                xchildnode.Value = LCase(xeintrag) & "=" & xwert_neu
                 xparentnode.Attributes.Append(xchildnode)
             End If
 
@@ -346,9 +346,7 @@ Public Class Class_h
             xstreamwriter = New StreamWriter(xdateistream, System.Text.Encoding.Default)
 
             For x_i As Integer = 0 To xxmldoc.FirstChild.Attributes.Count - 1
-                xzeile = LCase(xxmldoc.FirstChild.Attributes.Item(x_i).Name.ToString)
-                xzeile = xzeile & "="
-                xzeile = xzeile & xxmldoc.FirstChild.Attributes.Item(x_i).InnerText.ToString
+                xzeile = xxmldoc.FirstChild.Attributes.Item(x_i).InnerText.ToString
                 xstreamwriter.WriteLine(xzeile)
             Next
 
@@ -358,6 +356,7 @@ Public Class Class_h
             ini_schreiben = True
 
         Catch ex As Exception
+            error_description = Err.Description
         End Try
 
     End Function

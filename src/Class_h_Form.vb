@@ -48,7 +48,10 @@ Public Class Class_h_Form
             gp.AddArc(0, 0, diameter, diameter, 180, 90)
 
             ' Everything outside the path is cut away and no longer receives drawing or clicks.
+            Dim xregion_alt As Region = f.Region
             f.Region = New Region(gp)
+            If xregion_alt IsNot Nothing Then xregion_alt.Dispose()
+            gp.Dispose()
 
             ' Every WhiteSmoke pixel becomes see-through. This includes the strips filled below
             ' and any other WhiteSmoke element on this form.
@@ -65,12 +68,14 @@ Public Class Class_h_Form
             ' graduierte shadow for the left bottom
             rect = New Rectangle(Allgemein.voffset_schatten, f.Height - Allgemein.voffset_schatten, f.Width, f.Height)
             Dim lgb As New Drawing2D.LinearGradientBrush(rect, Color.DarkGray, Color.WhiteSmoke, Drawing2D.LinearGradientMode.Vertical)
-            e.Graphics.FillRectangle(Brushes.DarkGray, rect)
+            e.Graphics.FillRectangle(lgb, rect)
+            lgb.Dispose()
 
             ' graduierte shadow for the right bottom
             rect = New Rectangle(f.Width - Allgemein.voffset_schatten, Allgemein.voffset_schatten, f.Width, f.Height)
             Dim lgb2 As New Drawing2D.LinearGradientBrush(rect, Color.DarkGray, Color.WhiteSmoke, Drawing2D.LinearGradientMode.Horizontal)
-            e.Graphics.FillRectangle(Brushes.DarkGray, rect)
+            e.Graphics.FillRectangle(lgb2, rect)
+            lgb2.Dispose()
 
         Catch ex As Exception
 

@@ -126,9 +126,6 @@ Public Class Class_h_form_controls
             Dim vcontrol As Control
             vcontrol = xf.GetNextControl(xf, True)
             Do While vcontrol IsNot Nothing
-                ' When the walk runs out, vcontrol is Nothing. typ_get returns "" for it, so the
-                ' check fails and the loop ends.
-                vcontrol = xf.GetNextControl(vcontrol, True)
                 If typ_get(vcontrol) = "TextBox" Then
                     Dim xtextbox As TextBox = vcontrol
                     xtextbox.BorderStyle = BorderStyle.FixedSingle
@@ -145,6 +142,7 @@ Public Class Class_h_form_controls
                     'Border neu zeichnen
                     g.DrawRectangle(pencolor_1, New Rectangle(xtextbox.Left + x - 1, xtextbox.Top + y - 1, xtextbox.Width + 1, xtextbox.Height + 1))
                 End If
+                vcontrol = xf.GetNextControl(vcontrol, True)
             Loop
             pencolor_1.Dispose()
         Catch ex As Exception
@@ -207,7 +205,9 @@ Public Class Class_h_form_controls
         gp.CloseFigure()
 
         ' The path uses the control's own coordinates, so the clip starts at its top-left corner.
+        Dim xregion_alt As Region = c.Region
         c.Region = New Region(gp)
+        If xregion_alt IsNot Nothing Then xregion_alt.Dispose()
 
         c.BackColor = c.BackColor
 
@@ -252,6 +252,7 @@ Public Class Class_h_form_controls
             g.DrawArc(pencolor_1, pos_ver + width - (2 * xradius), pos_hor, xradius * 2, xradius * 2, 270, 90) ' right upper corner
             g.DrawArc(pencolor_1, pos_ver, pos_hor + height - (2 * xradius), xradius * 2, xradius * 2, 90, 90) ' left lower corner
             g.DrawArc(pencolor_1, pos_ver + width - (2 * xradius), pos_hor + height - (2 * xradius), xradius * 2, xradius * 2, 0, 90) ' right lower corner
+            pencolor_1.Dispose()
 
         Catch ex As Exception
 

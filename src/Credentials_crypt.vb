@@ -13,6 +13,7 @@ Public Class Credentials_crypt
             meldungsfenster_ueberschrift = "INI-Datei erstellen"
 
             Dim user_name, domainname, encrypted_password, crypt_error As String
+            Dim ini_ok As Boolean
             encrypted_password = ""
             user_name = ""
             domainname = ""
@@ -78,19 +79,26 @@ Public Class Credentials_crypt
             If chb_crypt.Checked = True Then
                 ' This flag follows the checkbox and tells whether DefaultPassword holds encrypted
                 ' text.
-                ini_schreiben(vini_datei, "credentials_crypt", "1")
+                ini_ok = ini_schreiben(vini_datei, "credentials_crypt", "1")
             Else
-                ini_schreiben(vini_datei, "credentials_crypt", "0")
+                ini_ok = ini_schreiben(vini_datei, "credentials_crypt", "0")
             End If
 
-            ini_schreiben(vini_datei, "DefaultUserName", user_name)
-            ini_schreiben(vini_datei, "DefaultPassword", encrypted_password)
-            ini_schreiben(vini_datei, "DefaultDomainName", domainname)
+            ' after the first key that cannot be written, no further key is written
+            ini_ok = ini_ok AndAlso ini_schreiben(vini_datei, "DefaultUserName", user_name)
+            ini_ok = ini_ok AndAlso ini_schreiben(vini_datei, "DefaultPassword", encrypted_password)
+            ini_ok = ini_ok AndAlso ini_schreiben(vini_datei, "DefaultDomainName", domainname)
 
             If ForceAutoLogon.Checked = True Then
-                ini_schreiben(vini_datei, "ForceAutoLogon", "1")
+                ini_ok = ini_ok AndAlso ini_schreiben(vini_datei, "ForceAutoLogon", "1")
             Else
-                ini_schreiben(vini_datei, "ForceAutoLogon", "0")
+                ini_ok = ini_ok AndAlso ini_schreiben(vini_datei, "ForceAutoLogon", "0")
+            End If
+            If ini_ok = False Then
+                MsgBox("Fehler beim Schreiben der INI-Datei '" & vini_datei & "' (" & error_description & ").", _
+                                    MsgBoxStyle.Critical, _
+                                    meldungsfenster_ueberschrift)
+                Exit Sub
             End If
 
 

@@ -5,7 +5,7 @@ Public Class JobTests
     Public Sub Start_with_ini_fills_the_window()
         Run(Sub()
                 Fresh()
-                WriteIni("DefaultUserName=anna", "DefaultPassword=" & Encrypt("geheim"), "DefaultDomainName=FIRMA",
+                WriteIni("DefaultUserNameAlt=bert", "DefaultUserName=anna", "DefaultPassword=" & Encrypt("geheim"), "DefaultDomainName=FIRMA",
                          "credentials_crypt=1", "ForceAutoLogon=1")
                 Assert.True(start_05())
                 Assert.Equal("anna", f.DefaultUserName.Text)
@@ -65,10 +65,12 @@ Public Class JobTests
         Run(Sub()
                 Fresh()
                 Winlogon().SetValue("AutoAdminLogon", "1")
+                Winlogon().SetValue("DefaultPassword", "geheim")
                 Answer = DialogResult.No
                 start_05()
                 f.Delete_btn.PerformClick()
                 Assert.Equal("0", Winlogon().GetValue("AutoAdminLogon"))
+                Assert.Null(Winlogon().GetValue("DefaultPassword"))
                 Assert.Equal("Autologon wurde rückgesetzt.", f.Status.Text)
                 Assert.False(f.Delete_btn.Visible OrElse f.delete_lbl.Visible OrElse f.delete_info.Visible)
             End Sub)
@@ -107,8 +109,9 @@ Public Class JobTests
     Public Sub Ini_dialog_writes_the_ini_with_encrypted_password()
         Run(Sub()
                 Fresh()
+                WriteIni("[Autologon]", "; Kommentar = Beispiel", "alter Name=x")
                 f.DefaultUserName.Text = "anna"
-                f.DefaultPassword.Text = "geheim"
+                f.DefaultPassword.Text = "Kennwört"
                 f.DefaultDomainName.Text = "FIRMA"
                 f.ForceAutoLogon.Checked = True
                 InDialog = Sub() f_cc.INIwrite_btn.PerformClick()
@@ -117,10 +120,11 @@ Public Class JobTests
                 Assert.False(f_cc.Visible)
                 Assert.Equal("1", Class_h.ini_einlesen(vini_datei, "credentials_crypt"))
                 Assert.Equal("anna", Class_h.ini_einlesen(vini_datei, "DefaultUserName"))
-                Assert.NotEqual("geheim", Class_h.ini_einlesen(vini_datei, "DefaultPassword"))
-                Assert.Equal("geheim", Decrypt(Class_h.ini_einlesen(vini_datei, "DefaultPassword")))
+                Assert.NotEqual("Kennwört", Class_h.ini_einlesen(vini_datei, "DefaultPassword"))
+                Assert.Equal("Kennwört", Decrypt(Class_h.ini_einlesen(vini_datei, "DefaultPassword")))
                 Assert.Equal("FIRMA", Class_h.ini_einlesen(vini_datei, "DefaultDomainName"))
                 Assert.Equal("1", Class_h.ini_einlesen(vini_datei, "ForceAutoLogon"))
+                Assert.Equal({"[Autologon]", "; Kommentar = Beispiel", "alter Name=x"}, File.ReadAllLines(vini_datei).Take(3))
             End Sub)
     End Sub
 

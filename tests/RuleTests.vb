@@ -64,6 +64,13 @@ Public Class RuleTests
                 InDialog = Sub() f_cc.INIwrite_btn.PerformClick()
                 f.INI_btn.PerformClick()
                 Assert.Equal(vDefaultPassword, Class_h.ini_einlesen(vini_datei, "DefaultPassword"))
+
+                Fresh()
+                vini_datei = Path.Combine("fehlt", "Autologon.ini")
+                f.DefaultUserName.Text = "anna"
+                InDialog = Sub() f_cc.INIwrite_btn.PerformClick()
+                f.INI_btn.PerformClick()
+                Assert.StartsWith("Fehler beim Schreiben der INI-Datei", Assert.Single(Shown))
             End Sub)
     End Sub
 
