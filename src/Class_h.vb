@@ -28,8 +28,8 @@ Public Class Class_h
         Dim xreturn As String
         Dim xiv_bytes As Byte()
         Dim xkey_bytes As Byte()
-        Dim xiv_length As Integer = 32
-        Dim xkey_length As Integer = 16
+        Dim xkey_length As Integer = 32
+        Dim xiv_length As Integer = 16
         Dim xencryptor As ICryptoTransform
         Dim xklartext As Byte()
         Dim aesAlg As RijndaelManaged
@@ -37,18 +37,18 @@ Public Class Class_h
         ' '' kleiner machen für unicode UTF8 7-bit verträglich
         ' '' XXX so verhält es sich auch, wenn UTF8 in Php nicht geht XXX
         If xunicode_utf16 Then
-            xiv_length = 16
-            xkey_length = 8
+            xkey_length = 16
+            xiv_length = 8
         End If
 
         ' '' teilweise sogar 24 Zeichen Key qwertzuiopüASDFGHJKL
         ' '' viele verschiedene Varianten vorhanden - mit 32 Zeichen test
         If xunicode_utf16 Then
-            xkey_bytes = (New System.Text.UnicodeEncoding).GetBytes(xkey.PadRight(16, "*"c))
-            xiv_bytes = (New System.Text.UnicodeEncoding).GetBytes(xiv.PadRight(8, "*"c))
+            xkey_bytes = (New System.Text.UnicodeEncoding).GetBytes(xkey.PadRight(xkey_length, "*"c))
+            xiv_bytes = (New System.Text.UnicodeEncoding).GetBytes(xiv.PadRight(xiv_length, "*"c))
         Else
-            xkey_bytes = System.Text.Encoding.ASCII.GetBytes(xkey.PadRight(32, "*"c))
-            xiv_bytes = System.Text.Encoding.ASCII.GetBytes(xiv.PadRight(16, "*"c))
+            xkey_bytes = System.Text.Encoding.ASCII.GetBytes(xkey.PadRight(xkey_length, "*"c))
+            xiv_bytes = System.Text.Encoding.ASCII.GetBytes(xiv.PadRight(xiv_length, "*"c))
         End If
 
         aesAlg = New RijndaelManaged
@@ -62,9 +62,9 @@ Public Class Class_h
 
                 ' '' nur wenn iv Mode CBC=1
                 Select Case xmode
-                    Case 1
+                    Case CipherMode.CBC
                         .IV = xiv_bytes
-                    Case 2
+                    Case CipherMode.ECB
                         'nichts erforderlich
                 End Select
 
@@ -98,8 +98,6 @@ Public Class Class_h
 
         Dim aesAlg As RijndaelManaged
 
-        Dim sha1Obj As SHA1CryptoServiceProvider
-
         Dim xIV_byte() As Byte
         Dim xkey_byte() As Byte
 
@@ -116,7 +114,6 @@ Public Class Class_h
         Try
 
             aesAlg = New RijndaelManaged
-            sha1Obj = New SHA1CryptoServiceProvider
 
             ' '' kleiner machen für unicode UTF8 7-bit verträglich
             ' '' XXX so verhält es sich auch, wenn UTF8 in Php nicht geht XXX
@@ -131,11 +128,11 @@ Public Class Class_h
             ' '' viele verschiedene Varianten vorhanden - mit 32 Zeichen test
 
             If xunicode_utf16 Then
-                xkey_byte = (New System.Text.UnicodeEncoding).GetBytes(xkey.PadRight(16, "*"c))
-                xIV_byte = (New System.Text.UnicodeEncoding).GetBytes(xiv.PadRight(8, "*"c))
+                xkey_byte = (New System.Text.UnicodeEncoding).GetBytes(xkey.PadRight(xkey_length, "*"c))
+                xIV_byte = (New System.Text.UnicodeEncoding).GetBytes(xiv.PadRight(xIV_length, "*"c))
             Else
-                xkey_byte = System.Text.Encoding.ASCII.GetBytes(xkey.PadRight(32, "*"c))
-                xIV_byte = System.Text.Encoding.ASCII.GetBytes(xiv.PadRight(16, "*"c))
+                xkey_byte = System.Text.Encoding.ASCII.GetBytes(xkey.PadRight(xkey_length, "*"c))
+                xIV_byte = System.Text.Encoding.ASCII.GetBytes(xiv.PadRight(xIV_length, "*"c))
             End If
 
             ' '' key eintragen
@@ -145,9 +142,9 @@ Public Class Class_h
 
                 ' '' nur wenn iv Mode CBC=1
                 Select Case xmode
-                    Case 1
+                    Case CipherMode.CBC
                         .IV = xIV_byte
-                    Case 2
+                    Case CipherMode.ECB
                         'nichts erforderlich
                 End Select
 
