@@ -83,15 +83,7 @@ Public Class Class_h
 
     End Function
 
-    Public Shared error_description_value As String
     Public Shared Property error_description() As String
-        Get
-            Return error_description_value
-        End Get
-        Set(value As String)
-            error_description_value = value
-        End Set
-    End Property
 
 
     Public Shared Function AES_Decrypt(ByVal xinput As String, ByVal xkey As String, ByVal xiv As String, ByVal xunicode_utf16 As Boolean, ByVal xmode As Integer) As String
