@@ -102,11 +102,11 @@ Module Allgemein
         'Beispiel für einen Aufruf: Autologon.exe -silent
         If My.Application.CommandLineArgs.Count > 0 Then
             For i = 0 To My.Application.CommandLineArgs.Count - 1
-                If InStr(My.Application.CommandLineArgs(i).ToString, "silent") > 0 Then
+                If InStr(My.Application.CommandLineArgs(i), "silent") > 0 Then
                     vsilent = True
                     Exit For
                 End If
-                If InStr(My.Application.CommandLineArgs(i).ToString, "-s") > 0 Then
+                If InStr(My.Application.CommandLineArgs(i), "-s") > 0 Then
                     vsilent = True
                     Exit For
                 End If

@@ -120,15 +120,15 @@ Public Class Class_autologon
             '
             If hklm1.GetValue("AutoAdminLogon") = "1" Then
                 Try
-                    f.DefaultUserName.Text = CType(hklm1.GetValue("DefaultUserName"), String)
+                    f.DefaultUserName.Text = hklm1.GetValue("DefaultUserName")
                 Catch ex As Exception
                 End Try
                 Try
-                    f.DefaultPassword.Text = CType(hklm1.GetValue("DefaultPassword"), String)
+                    f.DefaultPassword.Text = hklm1.GetValue("DefaultPassword")
                 Catch ex As Exception
                 End Try
                 Try
-                    f.DefaultDomainName.Text = CType(hklm1.GetValue("DefaultDomainName"), String)
+                    f.DefaultDomainName.Text = hklm1.GetValue("DefaultDomainName")
                 Catch ex As Exception
                 End Try
             End If

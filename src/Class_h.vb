@@ -335,7 +335,7 @@ Public Class Class_h
             xstreamwriter = New StreamWriter(xdateistream, System.Text.Encoding.Default)
 
             For x_i As Integer = 0 To xxmldoc.FirstChild.Attributes.Count - 1
-                xzeile = xxmldoc.FirstChild.Attributes.Item(x_i).InnerText.ToString
+                xzeile = xxmldoc.FirstChild.Attributes.Item(x_i).InnerText
                 xstreamwriter.WriteLine(xzeile)
             Next
 
