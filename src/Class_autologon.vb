@@ -141,16 +141,14 @@ Public Class Class_autologon
     Public Sub autologon_delete()
         status_show("", False)
         status_fehler_show("", False)
-        Dim vname As String = _
+        Dim lname As String = _
             "SOFTWARE\" & _
             "Microsoft\" & _
             "Windows NT\" & _
             "CurrentVersion\" & _
             "Winlogon"
-        Dim vset As String = ""
         Dim hklm1 As Microsoft.Win32.RegistryKey = Nothing
         Try
-            Dim lname As String = vname
             Try
                 hklm1 = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(lname, True)
             Catch ex As Exception
