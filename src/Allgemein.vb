@@ -228,7 +228,7 @@ Module Allgemein
                     "Windows NT\" & _
                     "CurrentVersion\" & _
                     "Winlogon"
-                Dim autalr As Boolean = False
+                Dim xwerte_eingelesen As Boolean = False
                 Try
                     Dim hklm1 As Microsoft.Win32.RegistryKey
                     hklm1 = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(lname, True)
@@ -239,13 +239,13 @@ Module Allgemein
                         Dim x As Integer = MsgBox("Autologon ist bereits gesetzt. Sollen die aktuellen Werte eingelesen werden?", MsgBoxStyle.Question + vbYesNo + vbDefaultButton2, vcaption)
                         If x <> vbNo Then
                             autlog.get_autologon()
-                            autalr = True
+                            xwerte_eingelesen = True
                         End If
                     End If
                     hklm1.Close()
                 Catch ex As Exception
                 End Try
-                If autalr = False Then
+                If xwerte_eingelesen = False Then
                     Try
                         f.DefaultUserName.Text = Class_h_environment.User
                     Catch ex As Exception
