@@ -12,9 +12,9 @@ Public Class Credentials_crypt
             Dim meldungsfenster_ueberschrift As String
             meldungsfenster_ueberschrift = "INI-Datei erstellen"
 
-            Dim user_name, domainname, encrypted_password, crypt_error As String
+            Dim user_name, domainname, ini_password, crypt_error As String
             Dim ini_ok As Boolean
-            encrypted_password = ""
+            ini_password = ""
             user_name = ""
             domainname = ""
             crypt_error = ""
@@ -29,7 +29,7 @@ Public Class Credentials_crypt
                 user_name = Username.Text
             End If
 
-            ' An empty password leaves encrypted_password empty, and DefaultPassword is then
+            ' An empty password leaves ini_password empty, and DefaultPassword is then
             ' written empty.
             If Len(pwd.Text) = 0 Then
             Else
@@ -37,9 +37,9 @@ Public Class Credentials_crypt
                     ' Text equal to vCryptPassword_hidden keeps vDefaultPassword as it is, so that
                     ' value is not encrypted a second time.
                     If pwd.Text = vCryptPassword_hidden Then
-                        encrypted_password = vDefaultPassword
+                        ini_password = vDefaultPassword
                     Else
-                        encrypted_password = AES_Encrypt(pwd.Text, _
+                        ini_password = AES_Encrypt(pwd.Text, _
                                             vcredentials_crypt_key, _
                                             vcredentials_crypt_iv, _
                                             vcredentials_crypt_unicode, _
@@ -47,7 +47,7 @@ Public Class Credentials_crypt
                         ' error_description is read straight after the call; an empty result from
                         ' AES_Encrypt counts as failure and nothing is written.
                         crypt_error = error_description
-                        If encrypted_password = "" Then
+                        If ini_password = "" Then
                             MsgBox("Fehler beim Verschlüsseln des Kennworts (" + crypt_error + ").", _
                                                 MsgBoxStyle.Critical, _
                                                 meldungsfenster_ueberschrift)
@@ -64,7 +64,7 @@ Public Class Credentials_crypt
                         pwd.Focus()
                         Exit Sub
                     Else
-                        encrypted_password = pwd.Text
+                        ini_password = pwd.Text
                     End If
                 End If
             End If
@@ -86,7 +86,7 @@ Public Class Credentials_crypt
 
             ' after the first key that cannot be written, no further key is written
             ini_ok = ini_ok AndAlso ini_schreiben(vini_datei, "DefaultUserName", user_name)
-            ini_ok = ini_ok AndAlso ini_schreiben(vini_datei, "DefaultPassword", encrypted_password)
+            ini_ok = ini_ok AndAlso ini_schreiben(vini_datei, "DefaultPassword", ini_password)
             ini_ok = ini_ok AndAlso ini_schreiben(vini_datei, "DefaultDomainName", domainname)
 
             If ForceAutoLogon.Checked = True Then
