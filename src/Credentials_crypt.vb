@@ -104,7 +104,7 @@ Public Class Credentials_crypt
 
             ' Fertig
             ' ------
-            MsgBox("Die INI-Datei wurde aktualisiert.", MsgBoxStyle.Information, "INI-Datei erstellen")
+            MsgBox("Die INI-Datei wurde aktualisiert.", MsgBoxStyle.Information, meldungsfenster_ueberschrift)
             Me.Close()
 
         Catch ex As Exception
