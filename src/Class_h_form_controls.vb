@@ -156,9 +156,6 @@ Public Class Class_h_form_controls
     Public Shared Sub textbox_bordercolor(xtextbox As TextBox, sender As System.Object, e As System.Windows.Forms.PaintEventArgs, xwidth As Single, xcolor As Color)
         Try
             Dim g As Graphics = e.Graphics
-            If xwidth = 1 Then
-                xwidth = 1
-            End If
             Dim pencolor_1 As New Pen(xcolor, xwidth)
 
             xtextbox.BorderStyle = BorderStyle.FixedSingle
