@@ -1,4 +1,4 @@
-''' <summary>One test for each job in JOBS.md, through the main window f, its buttons and the start functions.</summary>
+''' <summary>One test for each job the program offers, through the main window f, its buttons and the start functions.</summary>
 Public Class JobTests
 
     <Fact>
