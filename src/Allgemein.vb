@@ -196,8 +196,8 @@ Module Allgemein
         'ForceAutoLogon
         Try
             If class_h_file.exists(vini_datei) Then
-                Dim j As String = Class_h.ini_einlesen(vini_datei, "ForceAutoLogon")
-                If j = "1" Then
+                Dim xForceAutoLogon As String = Class_h.ini_einlesen(vini_datei, "ForceAutoLogon")
+                If xForceAutoLogon = "1" Then
                     vForceAutoLogon = True
                     f.ForceAutoLogon.Checked = vForceAutoLogon
                 End If
@@ -207,8 +207,8 @@ Module Allgemein
         'silent
         Try
             If class_h_file.exists(vini_datei) Then
-                Dim j As String = Class_h.ini_einlesen(vini_datei, "silent")
-                If j = "1" Then
+                Dim xsilent As String = Class_h.ini_einlesen(vini_datei, "silent")
+                If xsilent = "1" Then
                     vsilent = True
                 End If
             End If
@@ -236,8 +236,8 @@ Module Allgemein
                         f.Delete_btn.Visible = True
                         f.delete_lbl.Visible = True
                         f.delete_info.Visible = True
-                        Dim x As Integer = MsgBox("Autologon ist bereits gesetzt. Sollen die aktuellen Werte eingelesen werden?", MsgBoxStyle.Question + vbYesNo + vbDefaultButton2, vcaption)
-                        If x <> vbNo Then
+                        Dim xantwort As Integer = MsgBox("Autologon ist bereits gesetzt. Sollen die aktuellen Werte eingelesen werden?", MsgBoxStyle.Question + vbYesNo + vbDefaultButton2, vcaption)
+                        If xantwort <> vbNo Then
                             autlog.get_autologon()
                             xwerte_eingelesen = True
                         End If
